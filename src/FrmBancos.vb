@@ -851,7 +851,7 @@ Public Class FrmBancos
                             drMov("GUID") = ""
                             ' The note holds day/month without zero padding, so day 5 of month 3
                             ' gives "5/3".
-                            drMov("OBS") = CStr(Day(r.GetValue("Data").ToString)) & "/" & CStr(Month(r.GetValue("Data").ToString))
+                            drMov("OBS") = CStr(DateAndTime.Day(r.GetValue("Data").ToString)) & "/" & CStr(Month(r.GetValue("Data").ToString))
                             drMov("RiCDRCntb") = ""
                             drMov("RiCDRCConta") = ""
                             drMov("RiCDRTDOC") = 0
