@@ -24,7 +24,7 @@ Module RotinasComuns
             Do While sPasta = ""
                 sPasta = InputBox("Pasta", "Pasta Comum")
                 ' A trailing backslash lets the file name be appended directly.
-                If Mid(sPasta, Len(sPasta), 1) <> "\" Then
+                If sPasta <> "" AndAlso Mid(sPasta, Len(sPasta), 1) <> "\" Then
                     sPasta = sPasta & "\"
                 End If
             Loop
