@@ -21,12 +21,19 @@ Friend Module Ajuda
         Dim sCon As String = ""
         Assert.True(New Geral.Base().LigacaoBaseDados(sCon, "localhost", Utilizador, Senha, BD, ""))
         mySession.ConnectionString = sCon
-        Dim sql As New List(Of String)(File.ReadAllText(Path.Combine(Dados, "base.sql")).Split(";"c))
-        Assert.True(New Geral.AcessoDados With {.ConectionString = sCon}.ExecutaSqlEmTransacao(sql))
+        Executa("base.sql")
 
-        Pasta = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Pasta = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "\"
         Directory.CreateDirectory(Pasta)
         Ini.Escrever("Diversos", "PastaComum", Pasta)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a file of data\ on the test company, in one transaction.
+    ''' </summary>
+    Friend Sub Executa(ByVal sFicheiro As String)
+        Dim sql As New List(Of String)(File.ReadAllText(Path.Combine(Dados, sFicheiro)).Split(";"c))
+        Assert.True(New Geral.AcessoDados With {.ConectionString = mySession.ConnectionString}.ExecutaSqlEmTransacao(sql))
     End Sub
 
     Friend Function Ini() As Geral.ini

@@ -1,0 +1,1 @@
+UPDATE ParEmp SET Valor = '1' WHERE CPar = 'NIntMensal'

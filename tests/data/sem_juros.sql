@@ -1,0 +1,1 @@
+DELETE FROM Conta WHERE CConta = '6981'
