@@ -17,10 +17,17 @@ Public Class cl_Listas
     End Function
 
     Private Function Escolhe(ByVal sTitulo As String, ByVal dt As DataTable) As String
+        Dim anterior As Form = Form.ActiveForm
         Using frm As New FrmLista
             frm.Text = sTitulo
             frm.DtLista = dt
             frm.ShowDialog()
+            ' Under Mono the caller is active again only once the window manager says so; the
+            ' Tab that the caller then sends needs it.
+            Dim relogio As Stopwatch = Stopwatch.StartNew()
+            Do While Form.ActiveForm IsNot anterior AndAlso relogio.ElapsedMilliseconds < 1000
+                Application.DoEvents()
+            Loop
             Return frm.inCodigo
         End Using
     End Function
