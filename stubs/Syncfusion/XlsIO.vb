@@ -92,8 +92,8 @@ Namespace Syncfusion.XlsIO
         Public ReadOnly Property Cells As Object(,) Implements IRange.Cells
 
         Friend Sub New(ByVal linhas As List(Of Object()))
-            Dim usadas = From l In Enumerable.Range(0, linhas.Count) From c In Enumerable.Range(0, linhas(l).Length)
-                         Where Not IsDBNull(linhas(l)(c)) Select l, c
+            Dim usadas = (From l In Enumerable.Range(0, linhas.Count) From c In Enumerable.Range(0, linhas(l).Length)
+                          Where Not IsDBNull(linhas(l)(c)) Select l, c).ToList()
             If Not usadas.Any() Then
                 Cells = New Object(-1, -1) {}
                 Return
