@@ -1,5 +1,6 @@
 -- Demo data for the start and test commands: a MariaDB user with a password and two demo
 -- company databases on the schema in src/schema.sql. Run from the repository's root.
+SET NAMES utf8mb4;
 CREATE USER IF NOT EXISTS 'calvitor'@'%' IDENTIFIED BY 'calvitor2026';
 CREATE USER IF NOT EXISTS 'calvitor'@'localhost' IDENTIFIED BY 'calvitor2026';
 
