@@ -577,9 +577,6 @@ Public Class FrmBancos
                     dr("Erro") = 1
                     dr("Msg") = sRet
                     bTemErros = True
-                    ' bGerar ends up holding the state of the last row added, while bTemErros
-                    ' records whether any row failed.
-                    bGerar = False
                 Else
                     dr("Erro") = 0
                     dr("Msg") = ""
@@ -591,7 +588,7 @@ Public Class FrmBancos
             End If
         Next
 
-        ' Gerar is enabled only when bGerar is True; Limpar disables it otherwise.
+        ' Gerar is enabled when any row passed, even if others failed; Limpar disables it otherwise.
         If bGerar = True Then
             BtGerar.Enabled = True
         End If

@@ -236,18 +236,16 @@ Public Class FrmSelEmpresa
         ' This is the same per-user settings file that CarregaEmpresas reads the shared folder
         ' from.
         ClassIni.FicheiroIni = myFile
-        ' The credentials are saved before connecting, so they persist even if the connection
-        ' fails.
-        bSuccsess = ClassIni.Escrever("SQL", "Empresa", BD)
-        bSuccsess = ClassIni.Escrever("SQL", "Password", GeralClass.Encripta(Password))
-        bSuccsess = ClassIni.Escrever("SQL", "Username", Utilizador)
-        bSuccsess = ClassIni.Escrever("SQL", "Servidor", Servidor)
 
         Dim sCon As String = String.Empty
         Dim oBase As New Geral.Base
-        ' mySession must already be set, because its FicheiroIni is read here. The session is
-        ' updated only when the connection succeeds.
+        ' mySession must already be set, because its FicheiroIni is read here. The credentials
+        ' and the session are updated only when the connection succeeds.
         If oBase.LigacaoBaseDados(sCon, Servidor, Utilizador, Password, BD, mySession.FicheiroIni.ToString) Then
+            bSuccsess = ClassIni.Escrever("SQL", "Empresa", BD)
+            bSuccsess = ClassIni.Escrever("SQL", "Password", GeralClass.Encripta(Password))
+            bSuccsess = ClassIni.Escrever("SQL", "Username", Utilizador)
+            bSuccsess = ClassIni.Escrever("SQL", "Servidor", Servidor)
             With mySession
                 .ConnectionString = sCon
                 .Servidor = Servidor.ToString
@@ -256,11 +254,14 @@ Public Class FrmSelEmpresa
                 .NomeBaseDados = BD
                 .FicheiroIni = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) + "\LORVENO\" & myModulo & ".isi"
             End With
+        Else
+            ' A failed connection selects nothing and leaves the list open.
+            MsgBox("Parâmetros errados!!", MsgBoxStyle.Information, "Bancos CALVITOR")
+            Exit Sub
         End If
         oBase = Nothing
 
         Dim Dt_Sql As DataTable
-        ' This runs whether or not the connection above succeeded.
         Dt_Sql = oDadosEmpresa.LerNomeEmpresa()
         Dim cmbAno As String
         ' The first row's "Valor" column becomes the company name. With no rows, the name is

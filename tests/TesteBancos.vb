@@ -108,14 +108,15 @@ Public Class TesteBancos
     End Sub
 
     <Fact>
-    Public Sub Excel_AUltimaLinhaDecideSeGerarFicaAtivo()
+    Public Sub Excel_GerarFicaAtivoSeAlgumaLinhaPassaMesmoQueAUltimaFalhe()
         Prepara()
-        Dim frm As FrmBancos = Bancos("extrato.xls")
-        Assert.True(frm.BtGerar.Enabled)
         Executa("sem_juros.sql")
-        frm.Limpar()
-        frm = Bancos("extrato.xls")
+        Dim frm As FrmBancos = Bancos("extrato.xls")
         Assert.Equal({"", "", "Conta"}, Coluna(frm, "Msg"))
+        Assert.True(frm.BtGerar.Enabled)
+        Executa("sem_contas.sql")
+        frm = Bancos("extrato.xls")
+        Assert.Equal({"Conta", "Conta", "Conta"}, Coluna(frm, "Msg"))
         Assert.False(frm.BtGerar.Enabled)
     End Sub
 

@@ -51,6 +51,16 @@ Public Class TesteEmpresas
         main.Show()
         NovaEmpresa("calvitor_demo")
         NovaEmpresa(BD)
+        ' A registered company whose login no longer works.
+        GravaEmpresa("2026;;" & BD & ";;ninguem;;" & New Geral.Base().Encripta(Senha) & ";;localhost;;Sem Acesso", Pasta)
+
+        Using frm As New FrmSelEmpresa
+            frm.Show()
+            Assert.Equal({"Parâmetros errados!!"}, Dialogos(Sub() DuploClique(frm.Grid, 2)))
+            Assert.Null(frm.inEmpresa)
+            Assert.True(frm.Visible)
+            Assert.NotEqual("ninguem", Ini.Ler("SQL", "Username"))
+        End Using
 
         Dim nomes As New List(Of Object)
         Dialogos(Sub() main.Mn_SelEmpresa.PerformClick(),
@@ -60,7 +70,7 @@ Public Class TesteEmpresas
                      DuploClique(grelha, 1)
                  End Sub)
 
-        Assert.Equal({"Empresa Demo, Lda", "Empresa Teste"}, nomes)
+        Assert.Equal({"Empresa Demo, Lda", "Empresa Teste", "Sem Acesso"}, nomes)
         Assert.Equal("Bancos CALVITOR - Empresa Teste", main.Text)
         Assert.True(main.Mn_Bancos.Enabled)
         Assert.Equal(BD, mySession.NomeBaseDados)

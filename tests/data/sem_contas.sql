@@ -1,0 +1,1 @@
+DELETE FROM Conta WHERE CConta IN ('2211', '2111')
