@@ -152,23 +152,27 @@ Public Class FrmBancos
         Dim workbook As IWorkbook
         Dim worksheet As IWorksheet
 
-        'Open an existing workbook.
-        workbook = application.Workbooks.Open(sFile)
+        Try
+            'Open an existing workbook.
+            workbook = application.Workbooks.Open(sFile)
 
-        'access first worksheet from the workbook instance.
-        worksheet = workbook.Worksheets(0)
+            'access first worksheet from the workbook instance.
+            worksheet = workbook.Worksheets(0)
 
-        ' ColumnNames makes the first used row the header, so data starts on the second row.
-        ' Columns are read by position: 0 date, 2 description, 3 amount, 4 account, 5 document
-        ' number.
-        dtExcel = worksheet.ExportDataTable(worksheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
+            ' ColumnNames makes the first used row the header, so data starts on the second row.
+            ' Columns are read by position: 0 date, 2 description, 3 amount, 4 account, 5 document
+            ' number.
+            dtExcel = worksheet.ExportDataTable(worksheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
 
-        'Close the workbook.
-        workbook.Close()
-        ' Lets the engine be disposed without raising an error for the unsaved workbook.
-        excelEngine.ThrowNotSavedOnDestroy = False
+            'Close the workbook.
+            workbook.Close()
+        Finally
+            ' Lets the engine be disposed without raising an error for the unsaved workbook, also
+            ' when the file could not be read.
+            excelEngine.ThrowNotSavedOnDestroy = False
 
-        excelEngine.Dispose()
+            excelEngine.Dispose()
+        End Try
 
 
     End Sub
@@ -289,6 +293,8 @@ Public Class FrmBancos
             e.Cancel = True
             MsgBox("O Documento é obrigatório!", MsgBoxStyle.Critical, "Bancos CALVITOR")
         End If
+
+        bValidar = False
 
     End Sub
     Private Sub Bt_Conta_Click(sender As Object, e As EventArgs) Handles Bt_Conta.Click

@@ -87,6 +87,8 @@ Public Class FrmNovaEmpresa
             sLinha = sLinha & sAnoProc
 
             Call GravaEmpresa(sLinha, sPasta)
+            ' Reloaded so the duplicate check also sees the company just saved.
+            Call CarregaEmpresas(sPasta, Param, sRegistos, New String(0) {})
 
             MsgBox("Parâmetros gravados e teste de ligação à Empresa efetuado!", MsgBoxStyle.Information, "Bancos CALVITOR")
 

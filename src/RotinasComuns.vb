@@ -51,26 +51,25 @@ Module RotinasComuns
 
         End If
 
-        Dim objReader As New System.IO.StreamReader(sEmp, System.Text.Encoding.UTF8)
+        Using objReader As New System.IO.StreamReader(sEmp, System.Text.Encoding.UTF8)
 
-        Do
-            TextLine = objReader.ReadLine
-            ' Blank lines are skipped. The loop ends when ReadLine returns Nothing at end of file.
-            If TextLine > "" Then
-                Ct = Ct + 1
-                ' Fields are separated by ";;". Every line needs at least six fields, or the index
-                ' 5 lookup throws.
-                sVar = Split(TextLine, ";;")
-                ReDim Preserve Param(Ct)
-                ReDim Preserve sRegistos(Ct)
-                ReDim Preserve sEmpresas(Ct)
-                Param(Ct) = sVar(1)
-                sEmpresas(Ct) = sVar(5)
-                sRegistos(Ct) = TextLine
-            End If
-        Loop Until TextLine Is Nothing
-
-        objReader.Close()
+            Do
+                TextLine = objReader.ReadLine
+                ' Blank lines are skipped. The loop ends when ReadLine returns Nothing at end of file.
+                If TextLine > "" Then
+                    Ct = Ct + 1
+                    ' Fields are separated by ";;". Every line needs at least six fields, or the index
+                    ' 5 lookup throws.
+                    sVar = Split(TextLine, ";;")
+                    ReDim Preserve Param(Ct)
+                    ReDim Preserve sRegistos(Ct)
+                    ReDim Preserve sEmpresas(Ct)
+                    Param(Ct) = sVar(1)
+                    sEmpresas(Ct) = sVar(5)
+                    sRegistos(Ct) = TextLine
+                End If
+            Loop Until TextLine Is Nothing
+        End Using
     End Sub
 
     Public Sub GravaEmpresa(ByVal sEmp As String, sPasta As String)
