@@ -46,9 +46,9 @@ Public Class FrmNovaEmpresa
         Dim bOk As Boolean = True
         Dim sLinha As String
         Dim iResultado As Integer
-        Dim sAnoProc As String = String.Empty
+        Dim sNomeEmpresa As String = String.Empty
         Dim oEncr As New Geral.Base
-        Dim sEmpresa As String = String.Empty
+        Dim sAnoProc As String = String.Empty
 
         ' Rejected only when all four fields are empty; a partly filled entry goes on to the
         ' connection test.
@@ -70,21 +70,21 @@ Public Class FrmNovaEmpresa
         Dim sStringConexao As String = mySession.ConnectionString
 
         'Testa ligação e queries
-        LigarBD(bOk, sAnoProc, sEmpresa)
+        LigarBD(bOk, sNomeEmpresa, sAnoProc)
 
         'Volta a colocar a ligação do ficheiro
         mySession.ConnectionString = sStringConexao
 
         If bOk = True Then
             sLinha = ""
-            ' One record with six fields split by ";;": company name;;database;;user;;encrypted
-            ' password;;server;;year, e.g. "ACME;;DB01;;sa;;<encrypted>;;SRV1;;2023".
-            sLinha = sLinha & sEmpresa & ";;"
+            ' One record with six fields split by ";;": year;;database;;user;;encrypted
+            ' password;;server;;company name, e.g. "2023;;DB01;;sa;;<encrypted>;;SRV1;;ACME".
+            sLinha = sLinha & sAnoProc & ";;"
             sLinha = sLinha & Tb_Empresa.Text & ";;"
             sLinha = sLinha & Tb_Utilizador.Text & ";;"
             sLinha = sLinha & oEncr.Encripta(Tb_Senha.Text) & ";;"
             sLinha = sLinha & Tb_Servidor.Text & ";;"
-            sLinha = sLinha & sAnoProc
+            sLinha = sLinha & sNomeEmpresa
 
             Call GravaEmpresa(sLinha, sPasta)
             ' Reloaded so the duplicate check also sees the company just saved.
