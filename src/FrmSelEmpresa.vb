@@ -123,7 +123,7 @@ Public Class FrmSelEmpresa
 
         With Me.Grid
             .DataSource = DtEmpresas
-            .TableOptions.AllowSelection = 129
+            .TableOptions.AllowSelection = GridSelectionFlags.Row Or GridSelectionFlags.AlphaBlend
             .TableModel.Options.AlphaBlendSelectionColor = Color.Blue
             .TopLevelGroupOptions.ShowCaption = False
 
@@ -209,7 +209,7 @@ Public Class FrmSelEmpresa
 
         Dim record As Record
         ' The current record is the row of the double-clicked cell.
-        record = CType(e.TableControl.Table, Table).CurrentRecord
+        record = e.TableControl.Table.CurrentRecord
 
         Dim BD As String
         Dim Utilizador As String
@@ -217,15 +217,14 @@ Public Class FrmSelEmpresa
         Dim Servidor As String
         Dim myModulo As String
         Dim myFile As String
-        Dim bSuccsess As Boolean
-        Dim GeralClass As New Geral.Base
+        Dim oEncr As New Geral.Base
         Dim oDadosEmpresa As New Cl_Dados
 
         BD = record.GetValue("BD").ToString
         Utilizador = record.GetValue("Utilizador").ToString
         ' The stored password is decrypted for connecting and encrypted again before it is written
         ' to the settings file.
-        Password = GeralClass.Desencripta(record.GetValue("Password").ToString)
+        Password = oEncr.Desencripta(record.GetValue("Password").ToString)
         Servidor = record.GetValue("Servidor").ToString
 
         myModulo = "BancosCALVITOR"
@@ -241,16 +240,16 @@ Public Class FrmSelEmpresa
         Dim oBase As New Geral.Base
         ' mySession must already be set, because its FicheiroIni is read here. The credentials
         ' and the session are updated only when the connection succeeds.
-        If oBase.LigacaoBaseDados(sCon, Servidor, Utilizador, Password, BD, mySession.FicheiroIni.ToString) Then
-            bSuccsess = ClassIni.Escrever("SQL", "Empresa", BD)
-            bSuccsess = ClassIni.Escrever("SQL", "Password", GeralClass.Encripta(Password))
-            bSuccsess = ClassIni.Escrever("SQL", "Username", Utilizador)
-            bSuccsess = ClassIni.Escrever("SQL", "Servidor", Servidor)
+        If oBase.LigacaoBaseDados(sCon, Servidor, Utilizador, Password, BD, mySession.FicheiroIni) Then
+            ClassIni.Escrever("SQL", "Empresa", BD)
+            ClassIni.Escrever("SQL", "Password", oEncr.Encripta(Password))
+            ClassIni.Escrever("SQL", "Username", Utilizador)
+            ClassIni.Escrever("SQL", "Servidor", Servidor)
             With mySession
                 .ConnectionString = sCon
-                .Servidor = Servidor.ToString
-                .SqlUser = Utilizador.ToString
-                .SqlPassword = Password.ToString
+                .Servidor = Servidor
+                .SqlUser = Utilizador
+                .SqlPassword = Password
                 .NomeBaseDados = BD
                 .FicheiroIni = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) + "\LORVENO\" & myModulo & ".isi"
             End With
@@ -263,17 +262,17 @@ Public Class FrmSelEmpresa
 
         Dim Dt_Sql As DataTable
         Dt_Sql = oDadosEmpresa.LerNomeEmpresa()
-        Dim cmbAno As String
+        Dim sNomeEmpresa As String
         ' The first row's "Valor" column becomes the company name. With no rows, the name is
         ' empty.
         If Dt_Sql.Rows.Count > 0 Then
 
-            cmbAno = Dt_Sql.Rows(0)("Valor")
+            sNomeEmpresa = Dt_Sql.Rows(0)("Valor")
         Else
-            cmbAno = ""
+            sNomeEmpresa = ""
 
         End If
-        inEmpresa = cmbAno
+        inEmpresa = sNomeEmpresa
 
         ' Closing through the exit handler also sets myQueroSair.
         Call Bt_Sair_Click(sender, e)
