@@ -17,10 +17,7 @@ Public Class FrmBancos
     Dim myErros As DataTable
     Dim sTipoLan As String
 
-    Dim IgnoraKeydows As Boolean = False
     Dim iTipoNumero As Short
-
-    Dim inTipo As Short = 1
 
     Private Sub FrmBancos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Top = My.Computer.Screen.WorkingArea.Height \ 2 - Me.Height \ 2
@@ -179,14 +176,14 @@ Public Class FrmBancos
 
     Private Sub Bt_Diario_Click(sender As Object, e As EventArgs) Handles Bt_Diario.Click
 
-        Dim O As New cl_Listas
-        Dim S As String
+        Dim oListas As New cl_Listas
+        Dim sCodigo As String
 
-        S = O.Diarios()
+        sCodigo = oListas.Diarios()
 
         ' An empty result means the list was closed without a choice.
-        If S > "" Then
-            Tb_Diario.Text = S.ToString
+        If sCodigo > "" Then
+            Tb_Diario.Text = sCodigo
             Tb_Diario.Select()
             bValidar = True
             ' Tab with bValidar set validates the picked value right away and fills its label.
@@ -195,18 +192,18 @@ Public Class FrmBancos
             Tb_Diario.Select()
         End If
 
-        O = Nothing
+        oListas = Nothing
 
     End Sub
     Private Sub Bt_Doc_Click(sender As Object, e As EventArgs) Handles Bt_Doc.Click
 
-        Dim O As New cl_Listas
-        Dim S As String
+        Dim oListas As New cl_Listas
+        Dim sCodigo As String
 
-        S = O.Documentos()
+        sCodigo = oListas.Documentos()
 
-        If S > "" Then
-            Tb_Doc.Text = S.ToString
+        If sCodigo > "" Then
+            Tb_Doc.Text = sCodigo
             Tb_Doc.Select()
             bValidar = True
             System.Windows.Forms.SendKeys.Send("{TAB}")
@@ -214,7 +211,7 @@ Public Class FrmBancos
             Tb_Doc.Select()
         End If
 
-        O = Nothing
+        oListas = Nothing
 
     End Sub
     ''' <summary>
@@ -249,8 +246,8 @@ Public Class FrmBancos
 
         If Trim(Tb_Diario.Text) > "" Then
 
-            Dim Val As New Cl_Validacoes
-            Lista = Val.Diario(Tb_Diario.Text)
+            Dim oValidacoes As New Cl_Validacoes
+            Lista = oValidacoes.Diario(Tb_Diario.Text)
             If Lista(0) = "0" Then
                 e.Cancel = True
                 MsgBox("O Diário indicado não existe!", MsgBoxStyle.Critical, "Bancos CALVITOR")
@@ -278,8 +275,8 @@ Public Class FrmBancos
 
         If Trim(Tb_Doc.Text) > "" Then
 
-            Dim Val As New Cl_Validacoes
-            Lista = Val.Documento(Tb_Doc.Text)
+            Dim oValidacoes As New Cl_Validacoes
+            Lista = oValidacoes.Documento(Tb_Doc.Text)
             If Lista(0) = "0" Then
                 e.Cancel = True
                 MsgBox("O Documento indicado não existe!", MsgBoxStyle.Critical, "Bancos CALVITOR")
@@ -299,13 +296,13 @@ Public Class FrmBancos
     End Sub
     Private Sub Bt_Conta_Click(sender As Object, e As EventArgs) Handles Bt_Conta.Click
 
-        Dim O As New cl_Listas
-        Dim S As String
+        Dim oListas As New cl_Listas
+        Dim sCodigo As String
 
-        S = O.Contas()
+        sCodigo = oListas.Contas()
 
-        If S > "" Then
-            Tb_Conta.Text = S.ToString
+        If sCodigo > "" Then
+            Tb_Conta.Text = sCodigo
             Tb_Conta.Select()
             bValidar = True
             System.Windows.Forms.SendKeys.Send("{TAB}")
@@ -313,7 +310,7 @@ Public Class FrmBancos
             Tb_Conta.Select()
         End If
 
-        O = Nothing
+        oListas = Nothing
 
     End Sub
     Private Sub Tb_Conta_KeyUp(sender As Object, e As KeyEventArgs) Handles Tb_Conta.KeyUp
@@ -331,8 +328,8 @@ Public Class FrmBancos
 
         If Trim(Tb_Conta.Text) > "" Then
 
-            Dim Val As New Cl_Validacoes
-            Lista = Val.Conta(Tb_Conta.Text)
+            Dim oValidacoes As New Cl_Validacoes
+            Lista = oValidacoes.Conta(Tb_Conta.Text)
             If Lista(0) = "0" Then
                 e.Cancel = True
                 MsgBox("A Conta indicada não existe!", MsgBoxStyle.Critical, "Bancos CALVITOR")
@@ -410,11 +407,11 @@ Public Class FrmBancos
 
             .TopLevelGroupOptions.ShowCaption = False
 
-            Dim GridListad As New GridConditionalFormatDescriptor
-            GridListad.Appearance.AnyRecordFieldCell.Interior = New Syncfusion.Drawing.BrushInfo(Drawing.Color.Red)
-            GridListad.Appearance.AnyRecordFieldCell.TextColor = Drawing.Color.White
-            GridListad.Expression = "[Erro] =1"
-            .TableDescriptor.ConditionalFormats.Add(GridListad)
+            Dim formatoErro As New GridConditionalFormatDescriptor
+            formatoErro.Appearance.AnyRecordFieldCell.Interior = New Syncfusion.Drawing.BrushInfo(Drawing.Color.Red)
+            formatoErro.Appearance.AnyRecordFieldCell.TextColor = Drawing.Color.White
+            formatoErro.Expression = "[Erro] =1"
+            .TableDescriptor.ConditionalFormats.Add(formatoErro)
 
             .TableDescriptor.Columns("Data").Width = 80
             .TableDescriptor.Columns("Data").HeaderText = "Data"
@@ -428,7 +425,6 @@ Public Class FrmBancos
             .TableDescriptor.Columns("NoDoc").HeaderText = "No Doc."
             .TableDescriptor.Columns("NoDoc").Appearance.AnyRecordFieldCell.HorizontalAlignment = GridHorizontalAlignment.Left
             .TableDescriptor.Columns("NoDoc").Appearance.AnyRecordFieldCell.VerticalAlignment = GridVerticalAlignment.Middle
-            .TableDescriptor.Columns("NoDoc").ReadOnly = True
             .TableDescriptor.Columns("NoDoc").ReadOnly = True
 
             .TableDescriptor.Columns("Conta").Width = 105
@@ -485,7 +481,7 @@ Public Class FrmBancos
         Dim sRet As String = String.Empty
         Dim bErr As Boolean
         Dim bCampoCerto As Boolean
-        Dim nVal As Object
+        Dim bNumeroValido As Boolean
         Dim dtTemp As DataTable
         bTemErros = False
         bGerar = False
@@ -553,16 +549,16 @@ Public Class FrmBancos
 
                 ' Every row takes the bank account from the text box, which is why Bt_Folder
                 ' requires it first.
-                dr("ContaBanco") = Tb_Conta.Text.ToString
+                dr("ContaBanco") = Tb_Conta.Text
 
                 'Descritivo
                 dr("Descr") = row.Item(2)
 
                 'Montante
                 If IsDBNull(row.Item(3)) = False Then
-                    nVal = VerificaNumero(row.Item(3), True)
+                    bNumeroValido = VerificaNumero(row.Item(3), True)
 
-                    If nVal = False Then
+                    If bNumeroValido = False Then
                         bErr = True
                         sRet &= "Valor;"
                         dr("Valor") = 0
@@ -648,7 +644,7 @@ Public Class FrmBancos
     ''' bSinal also allows "-". Commas count as decimal points because they are replaced first. An
     ''' empty or all-space value passes, because the loop never runs.
     ''' </summary>
-    Public Function VerificaNumero(ByRef sTemp As String, ByVal bSinal As Boolean)
+    Public Function VerificaNumero(ByRef sTemp As String, ByVal bSinal As Boolean) As Boolean
 
         Dim i As Short
         Dim bRet As Boolean = True
@@ -730,9 +726,9 @@ Public Class FrmBancos
         Dim ContaD As String = String.Empty
         Dim ContaC As String = String.Empty
         Dim sCmp As String
-        Dim bOk As Boolean = False
+        Dim bRecusa As Boolean = False
 
-        Dim dtTemp1 As DataTable
+        Dim dtNInt As DataTable
 
         ' nCount and i are Short. An empty grid gives -1 and the loop is skipped; more than 32,768
         ' records overflow.
@@ -765,11 +761,11 @@ Public Class FrmBancos
                     '#######################################################################
                     '#######################################################################
 
-                    TestesFinais(bOk, r.GetValue("Conta").ToString, r.GetValue("ContaBanco").ToString, Mid(r.GetValue("NoDoc").ToString, 1, 20), sErr)
+                    TestesFinais(bRecusa, r.GetValue("Conta").ToString, r.GetValue("ContaBanco").ToString, Mid(r.GetValue("NoDoc").ToString, 1, 20), sErr)
 
-                    ' TestesFinais sets bOk to True when any check fails, so False here means the
+                    ' TestesFinais sets bRecusa to True when any check fails, so False here means the
                     ' row can be posted.
-                    If bOk = False Then
+                    If bRecusa = False Then
 
                         'CRIAR LANÇAMENTO
                         nReg = nReg + 1
@@ -903,9 +899,9 @@ Public Class FrmBancos
                         ' iTipoNumero 0 numbers entries per diary over the year; any other value
                         ' numbers them per diary and month.
                         If iTipoNumero = 0 Then
-                            dtTemp1 = oRecPag.LerProximoNDiarAnual(Me.Tb_Diario.Text)
+                            dtNInt = oRecPag.LerProximoNDiarAnual(Me.Tb_Diario.Text)
                         Else
-                            dtTemp1 = oRecPag.LerProximoNDiarMensal(Me.Tb_Diario.Text, nMes)
+                            dtNInt = oRecPag.LerProximoNDiarMensal(Me.Tb_Diario.Text, nMes)
                         End If
 
 
@@ -913,8 +909,8 @@ Public Class FrmBancos
                         ' and monthly numbering starts at month * 100000 + 1, so month 3 gives
                         ' 300001. After that the next number is N + 1, which leaves 99,999 numbers
                         ' in each month's block.
-                        If dtTemp1.Rows.Count > 0 Then
-                            If dtTemp1.Rows(0).Item("N") = 0 Then
+                        If dtNInt.Rows.Count > 0 Then
+                            If dtNInt.Rows(0).Item("N") = 0 Then
                                 If iTipoNumero = 0 Then
                                     nNInt = 1
                                 Else
@@ -922,7 +918,7 @@ Public Class FrmBancos
                                 End If
 
                             Else
-                                nNInt = dtTemp1.Rows(0).Item("N") + 1
+                                nNInt = dtNInt.Rows(0).Item("N") + 1
                             End If
                         Else
                             If iTipoNumero = 0 Then
@@ -989,7 +985,7 @@ Public Class FrmBancos
 
                     Else
 
-                        ' sErr always ends with ";" when bOk is True, so dropping the last
+                        ' sErr always ends with ";" when bRecusa is True, so dropping the last
                         ' character is safe here.
                         Dim dr As DataRow = myErros.NewRow()
                         sErr = Mid(sErr, 1, Len(sErr) - 1)
@@ -1049,25 +1045,25 @@ Public Class FrmBancos
     ''' Both accounts must exist for LerContaTrans, and the diary, document type and number must not
     ''' already have a header. Each failure appends a message ending in ";".
     ''' </summary>
-    Public Sub TestesFinais(ByRef bok As Boolean, ByVal sContaD As String, ByVal sContaC As String, ByVal sNoDoc As String, ByRef sErro As String)
+    Public Sub TestesFinais(ByRef bRecusa As Boolean, ByVal sContaD As String, ByVal sContaC As String, ByVal sNoDoc As String, ByRef sErro As String)
 
-        bok = False
+        bRecusa = False
 
         Dim dt As DataTable = oRecPag.LerContaTrans(sContaD)
         If dt.Rows.Count = 0 Then
-            bok = True
+            bRecusa = True
             sErro += "Conta não existente;"
         End If
 
         dt = oRecPag.LerContaTrans(sContaC)
         If dt.Rows.Count = 0 Then
-            bok = True
+            bRecusa = True
             sErro += "Conta Banco não existente;"
         End If
 
         dt = oRecPag.LerExisteCab(Me.Tb_Diario.Text, Me.Tb_Doc.Text, sNoDoc)
         If dt.Rows.Count > 0 Then
-            bok = True
+            bRecusa = True
             sErro += "Documento já importado;"
         End If
 
