@@ -44,12 +44,12 @@ Public Class Cl_Validacoes
         Return resultado
     End Function
 
-    Public Function Conta(ByVal sDoc As String) As List(Of String)
+    Public Function Conta(ByVal sConta As String) As List(Of String)
         Dim resultado As New List(Of String)
         Dim dt As DataTable
         Dim Cl As New Cl_RecPag
 
-        dt = Cl.LerConta(sDoc)
+        dt = Cl.LerConta(sConta)
         If dt.Rows.Count > 0 Then
             resultado.Add("1")
             resultado.Add(dt.Rows(0)("Descrição"))
