@@ -9,7 +9,7 @@ Friend Module Variaveis
     Public Const iNumeroAplicacao As Int32 = 49
 
     Public myboxAlertBackColor As Color = Color.FromArgb(0, 115, 198)
-    Public myboxAlertForekColor As Color = Color.White
+    Public myboxAlertForeColor As Color = Color.White
 
 
 End Module
