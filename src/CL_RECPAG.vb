@@ -11,7 +11,7 @@ Public Class Cl_RecPag
 
         Try
             Dim ObjDados As New AcessoDados
-            ObjDados.ConectionString = mySession.ConnectionString.ToString
+            ObjDados.ConectionString = mySession.ConnectionString
             dts = ObjDados.DataTable_Get(sSql)
             ObjDados = Nothing
         Catch ex As Exception
@@ -28,7 +28,7 @@ Public Class Cl_RecPag
 
         Try
             Dim ObjDados As New AcessoDados
-            ObjDados.ConectionString = mySession.ConnectionString.ToString
+            ObjDados.ConectionString = mySession.ConnectionString
             dts = ObjDados.DataTable_Get(sSql)
             ObjDados = Nothing
         Catch ex As Exception
@@ -49,7 +49,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (DR = N'" & Replace(sCodigo, "'", "''") & "')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -65,7 +65,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (TDoc = N'" & Replace(sCodigo, "'", "''") & "')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -81,7 +81,7 @@ Public Class Cl_RecPag
 
         Try
             Dim ObjDados As New AcessoDados
-            ObjDados.ConectionString = mySession.ConnectionString.ToString
+            ObjDados.ConectionString = mySession.ConnectionString
             dts = ObjDados.DataTable_Get(sSql)
             ObjDados = Nothing
         Catch ex As Exception
@@ -100,7 +100,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (CConta = N'" & Replace(sCodigo, "'", "''") & "')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -118,7 +118,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (CIFis = N'" & Replace(sNif, "'", "''") & "')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -132,7 +132,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (Via = " & iVia & ")"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -242,7 +242,7 @@ Public Class Cl_RecPag
         Next
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         Resultado = ObjDados.ExecutaSqlEmTransacao(listsql)
         ObjDados = Nothing
         Return Resultado
@@ -257,7 +257,7 @@ Public Class Cl_RecPag
         sSql = sSql & " From RsMov"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -272,7 +272,7 @@ Public Class Cl_RecPag
         sSql = sSql & " From RsMov"
         sSql = sSql & " WHERE (Nreg = " & lRegisto & ")"
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -329,7 +329,7 @@ Public Class Cl_RecPag
         Next
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         Resultado = ObjDados.ExecutaSqlEmTransacao(listsql)
         ObjDados = Nothing
         Return Resultado
@@ -346,7 +346,7 @@ Public Class Cl_RecPag
 
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -362,7 +362,7 @@ Public Class Cl_RecPag
 
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -376,7 +376,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (CConta = '" & Replace(sConta, "'", "''") & "' and Cntb='G')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -392,7 +392,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (CConta = N'" & Replace(sConta, "'", "''") & "' and Cntb='G')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         Resultado = ObjDados.DataTable_Set(dtIn, sSql)
         Return Resultado
     End Function
@@ -404,7 +404,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (DR = " & iDiario & " and TDoc1=" & iTdoc & " and NDoc1='" & Replace(sDoc, "'", "''") & "' )"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -417,7 +417,7 @@ Public Class Cl_RecPag
         sSql = "SELECT Valor "
         sSql = sSql & " FROM ParEmp where CPar='NIntMensal' "
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -434,7 +434,7 @@ Public Class Cl_RecPag
         sSql = sSql & " WHERE (CConta = N'" & Replace(sCodigo, "'", "''") & "')"
 
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 

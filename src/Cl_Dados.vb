@@ -10,7 +10,7 @@ Public Class Cl_Dados
         sSql = "SELECT Valor "
         sSql = sSql & " FROM ParEmp where CPar='NomeEmpresa' "
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 
@@ -23,7 +23,7 @@ Public Class Cl_Dados
         sSql = "SELECT Valor "
         sSql = sSql & " FROM ParEmp where CPar='AnoProc' "
         Dim ObjDados As New AcessoDados
-        ObjDados.ConectionString = mySession.ConnectionString.ToString
+        ObjDados.ConectionString = mySession.ConnectionString
         dt = ObjDados.DataTable_Get(sSql)
         ObjDados = Nothing
 

@@ -52,14 +52,14 @@ Public Class FrmNovaEmpresa
 
         ' Rejected only when all four fields are empty; a partly filled entry goes on to the
         ' connection test.
-        If Tb_Servidor.Text.ToString = "" And Tb_Utilizador.Text.ToString = "" And Tb_Senha.Text.ToString = "" And Tb_Empresa.Text.ToString = "" Then
+        If Tb_Servidor.Text = "" And Tb_Utilizador.Text = "" And Tb_Senha.Text = "" And Tb_Empresa.Text = "" Then
             MsgBox("Parâmetros não preenchidos!", MsgBoxStyle.Information, "Bancos CALVITOR")
             Exit Sub
         End If
 
         'Verifica se a empresa já existe!
         For iResultado = 1 To UBound(Param, 1)
-            If UCase(Param(iResultado)) = UCase(Tb_Empresa.Text.ToString) Then
+            If UCase(Param(iResultado)) = UCase(Tb_Empresa.Text) Then
                 MsgBox("Empresa já registada!", MsgBoxStyle.Information, "Bancos CALVITOR")
                 Exit Sub
             End If
@@ -120,7 +120,7 @@ Public Class FrmNovaEmpresa
         Dim sConnectionEstrutura As String
         Dim dTable As DataTable
 
-        sConnectionEstrutura = ConstruirConnectionString(Tb_Servidor.Text.ToString, Tb_Utilizador.Text.ToString, Tb_Senha.Text.ToString, Tb_Empresa.Text.ToString)
+        sConnectionEstrutura = ConstruirConnectionString(Tb_Servidor.Text, Tb_Utilizador.Text, Tb_Senha.Text, Tb_Empresa.Text)
 
         Try
             ' Opening first means an unreachable server or a bad login lands in Catch before
