@@ -604,8 +604,8 @@ Public Class FrmBancos
 
         Dim i As Short
         Dim sTemp As String
-        Dim nCr As Short
-        Dim nBa As Short
+        Dim nBarras As Short
+        Dim nHifens As Short
 
         If sTp = "" Then
             bCampoCerto = False
@@ -616,10 +616,10 @@ Public Class FrmBancos
                 If (Asc(Mid(sTemp, i, 1)) >= 48 And Asc(Mid(sTemp, i, 1)) <= 57) Or Asc(Mid(sTemp, i, 1)) = 45 Or Asc(Mid(sTemp, i, 1)) = 47 Then
 
                     If Mid(sTemp, i, 1) = "-" Then
-                        nBa += 1
+                        nHifens += 1
                     End If
                     If Mid(sTemp, i, 1) = "/" Then
-                        nCr += 1
+                        nBarras += 1
                     End If
 
                 Else
@@ -629,7 +629,7 @@ Public Class FrmBancos
             Next
 
             ' A value with two dashes and one slash passes here and is left for IsDate to decide.
-            If nBa = 2 Or nCr = 2 Then
+            If nHifens = 2 Or nBarras = 2 Then
                 bCampoCerto = True
 
             Else

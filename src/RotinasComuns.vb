@@ -85,11 +85,11 @@ Module RotinasComuns
     ''' <summary>
     ''' Returns 0 instead of throwing when conversion fails, so "abc" gives 0.
     ''' </summary>
-    Public Function TransformaEmDouble(ByRef anything As Object) As Double
+    Public Function TransformaEmDouble(ByRef valor As Object) As Double
         Dim res As Double = 0
 
         Try
-            res = Convert.ToDouble(anything)
+            res = Convert.ToDouble(valor)
         Catch ex As Exception
             res = 0
         End Try
